@@ -1,0 +1,15 @@
+using Aspose.Slides;
+using Aspose.Slides.SmartArt;
+using Drawing = System.Drawing;
+
+namespace selraZo
+{
+	struct SmartArtEntry
+	{
+		/// <summary>
+		/// Offset and extent of a diagram element, in that order.
+		/// </summary>
+		public float[] OffExt { get; set; }
+		public string sText { get; set; }
+    }
+}
