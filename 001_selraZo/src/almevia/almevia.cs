@@ -39,7 +39,7 @@ namespace almevia
             if (result.AsyncWaitHandle.WaitOne(timeoutMilliseconds))
             {
                 byte[] rb;
-                CallResult cR;
+                CallResult cR = default(CallResult);
 
                 try
                 {

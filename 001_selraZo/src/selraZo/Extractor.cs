@@ -10,7 +10,6 @@ using System.Drawing;
 using System.Drawing.Imaging;
 using System.Drawing.Drawing2D;
 using System.Runtime.InteropServices;
-using CustomTypes;
 using Microsoft.Win32.SafeHandles;
 using System.IO.Packaging;
 using System.Xml.XPath;

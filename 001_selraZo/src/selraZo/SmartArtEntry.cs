@@ -1,5 +1,4 @@
 using Aspose.Slides;
-using Aspose.Slides.SmartArt;
 using Drawing = System.Drawing;
 
 namespace selraZo
