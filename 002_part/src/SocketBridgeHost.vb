@@ -33,7 +33,7 @@ Friend Class SocketBridgeHost
 	''' does not deliver to them.
 	''' </summary>
 	<System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions> _
-	Private Shared Sub Main(args As String())
+	Friend Shared Sub Main(args As String())
 		Dim currentDomain As AppDomain = AppDomain.CurrentDomain
 
 		AddHandler currentDomain.UnhandledException, AddressOf SocketBridgeHost.OnUnhandledException

@@ -80,7 +80,7 @@ Friend Class SlideMerger
     ''' progress folder and 4 is the Base64 encrypted licence. With fewer than five arguments,
     ''' args(4) throws before any work starts.
     ''' </summary>
-    Private Shared Sub Main(args As String())
+    Friend Shared Sub Main(args As String())
         Dim logFile, levelName As String
         Dim appLogger As Logger = Nothing
         Dim maxArchives As Integer
@@ -147,6 +147,14 @@ Friend Class SlideMerger
         licenseWriter = Nothing
         licenseStream = Nothing
 
+        Merge(args, appLogger)
+    End Sub
+
+    ''' <summary>
+    ''' Merges the slides listed in the input file args(0) into one presentation or PDF of type
+    ''' args(1) in folder args(2), writes progress to folder args(3), and prints the result as JSON.
+    ''' </summary>
+    Friend Shared Sub Merge(args As String(), appLogger As Logger)
         Dim outputFolder As String = args(2)
         Dim inputFile As String = args(0)
         Dim progressFolder As String = args(3)

@@ -122,6 +122,33 @@ void *CreateEvent(void *security, int manual_reset, int initial_state, const cha
     return (void *)(intptr_t)(fd + 1);
 }
 
+/* A signal that breaks a wait may be the runtime asking this thread to stop (an abort, or
+ * shutdown): a call into managed code lets it do so. False when that call raised. */
+static int managed_checkpoint(void)
+{
+    static MonoMethod *sleep_method;
+    MonoObject *exc = NULL;
+    int32_t zero = 0;
+    void *args[1];
+    if (!sleep_method) {
+        MonoClass *thread = mono_class_from_name(mono_get_corlib(), "System.Threading", "Thread");
+        MonoMethod *method;
+        void *iter = NULL;
+        while (thread && (method = mono_class_get_methods(thread, &iter))) {
+            MonoMethodSignature *sig = mono_method_signature(method);
+            void *piter = NULL;
+            if (strcmp(mono_method_get_name(method), "Sleep") == 0 && mono_signature_get_param_count(sig) == 1 &&
+                mono_type_get_type(mono_signature_get_params(sig, &piter)) == MONO_TYPE_I4)
+                sleep_method = method;
+        }
+        if (!sleep_method)
+            return 1;
+    }
+    args[0] = &zero;
+    mono_runtime_invoke(sleep_method, NULL, args, &exc);
+    return exc == NULL;
+}
+
 int64_t WaitForSingleObject(void *handle, uint32_t timeout)
 {
     struct pollfd pfd;
@@ -131,9 +158,9 @@ int64_t WaitForSingleObject(void *handle, uint32_t timeout)
     pfd.events = POLLIN;
     if (pfd.fd < 0)
         return WAIT_FAILED;
-    do
-        ready = poll(&pfd, 1, timeout == INFINITE ? -1 : (int)timeout);
-    while (ready < 0 && errno == EINTR);
+    while ((ready = poll(&pfd, 1, timeout == INFINITE ? -1 : (int)timeout)) < 0 && errno == EINTR)
+        if (!managed_checkpoint())
+            return WAIT_FAILED;
     if (ready == 0)
         return WAIT_TIMEOUT;
     if (ready < 0 || read(pfd.fd, &signal, 1) != 1)
