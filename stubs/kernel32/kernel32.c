@@ -99,6 +99,15 @@ void *CreateFileW(const mono_unichar2 *name, uint32_t access, uint32_t share, vo
     return handle;
 }
 
+/* The ANSI form. Mono passes the string of a VB Declare (ByVal String, marshalled as VBByRefStr)
+ * as UTF-8 even when the Declare says Unicode, so such an assembly maps CreateFileW here. */
+void *CreateFileA(const char *name, uint32_t access, uint32_t share, void *security,
+                  uint32_t disposition, uint32_t flags, void *template_file)
+{
+    MonoString *wide = mono_string_new(mono_domain_get(), name);
+    return CreateFileW(mono_string_chars(wide), access, share, security, disposition, flags, template_file);
+}
+
 /* A named auto-reset event: a FIFO named after the event in the temp folder, held open for
  * reading and writing. Another process signals it by writing one byte; a wait takes one. */
 void *CreateEvent(void *security, int manual_reset, int initial_state, const char *name)
