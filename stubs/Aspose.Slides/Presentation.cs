@@ -191,23 +191,11 @@ namespace Aspose.Slides
         }
     }
 
-    public class ShapeCollection
+    /// <summary>The shapes of a shape tree, in document order.</summary>
+    public class ShapeCollection : List<Shape>
     {
-        readonly List<Shape> shapes;
-
-        internal ShapeCollection(XElement tree)
+        internal ShapeCollection(XElement tree) : base(Deck.Shapes(tree).Select(x => x.Name == Deck.P + "grpSp" ? new GroupShape(x) : new Shape(x)))
         {
-            shapes = Deck.Shapes(tree).Select(x => x.Name == Deck.P + "grpSp" ? new GroupShape(x) : new Shape(x)).ToList();
-        }
-
-        public int Count
-        {
-            get { return shapes.Count; }
-        }
-
-        public Shape this[int index]
-        {
-            get { return shapes[index]; }
         }
     }
 

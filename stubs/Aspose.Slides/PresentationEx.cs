@@ -211,23 +211,11 @@ namespace Aspose.Slides.Pptx
         }
     }
 
-    public class ShapeExCollection
+    /// <summary>The shapes of a shape tree, in document order.</summary>
+    public class ShapeExCollection : List<ShapeEx>
     {
-        readonly List<ShapeEx> shapes;
-
-        internal ShapeExCollection(XElement tree)
+        internal ShapeExCollection(XElement tree) : base(Deck.Shapes(tree).Select(ShapeEx.Of))
         {
-            shapes = Deck.Shapes(tree).Select(ShapeEx.Of).ToList();
-        }
-
-        public int Count
-        {
-            get { return shapes.Count; }
-        }
-
-        public ShapeEx this[int index]
-        {
-            get { return shapes[index]; }
         }
     }
 
