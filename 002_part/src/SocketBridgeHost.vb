@@ -145,14 +145,21 @@ Friend Class SocketBridgeHost
 			End Try
 
 			Dim bytes As Byte() = New [Byte](4095) {}
+			' One decoder for the whole connection keeps a character split between two reads whole.
+			Dim decoder As Decoder = utf8.GetDecoder()
+			Dim chars As Char() = New Char(utf8.GetMaxCharCount(bytes.Length) - 1) {}
 			Dim data As String = Nothing
 
 			While line IsNot Nothing AndAlso ((Not (line.Equals(AppStrings.DisconnectRequest))))
 				data = Nothing
 				line = ""
 				Dim receivedLen As Integer = client.Receive(bytes)
+				' A read of no bytes means the dispatcher closed the connection.
+				If receivedLen = 0 Then
+					Exit While
+				End If
 				While receivedLen <> 0
-					data = utf8.GetString(bytes, 0, receivedLen)
+					data = New String(chars, 0, decoder.GetChars(bytes, 0, receivedLen, chars, 0))
 					line += data
 					' A read shorter than the 4096-byte buffer is taken as the end of a request. A
 					' request that fills the buffer exactly, e.g. 4096 or 8192 bytes, waits here

@@ -73,6 +73,18 @@ Public Class SocketBridgeHostTests
     End Sub
 
     <Fact>
+    Public Sub ADispatcherThatClosesTheConnectionEndsTheBridge()
+        Using bridge As Process = StartBridge(Path.Combine(folder, "bridge.log"), "info", Port.ToString())
+            Using dispatcher As Socket = listener.AcceptSocket()
+                Assert.Equal("HELLO", Receive(dispatcher))
+            End Using
+            Dim exited As Boolean = bridge.WaitForExit(30000)
+            If Not exited Then bridge.Kill()
+            Assert.True(exited)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TheLicenceIsRefusedAndEndsTheBridge()
         Using bridge As Process = StartBridge(Path.Combine(folder, "bridge.log"), "info", Port.ToString(), "reports", "2")
             Using dispatcher As Socket = listener.AcceptSocket()
