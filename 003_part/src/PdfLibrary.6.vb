@@ -20,20 +20,26 @@ Partial Public Class PdfLibrary
         If _functionTable Is Nothing Then Return Nothing
         ' The array is pinned so the garbage collector cannot move it while the engine copies from
         ' its address. The pin must stay in place until AddToBuffer returns. A Nothing source
-        ' fails at Source.Length with a NullReferenceException.
+        ' fails at Source.Length with a NullReferenceException, and the pin is still freed.
         Dim Ptr As GCHandle = GCHandle.Alloc(Source, GCHandleType.Pinned)
-        Dim InputPtr As IntPtr = _functionTable.CreateBuffer(_handle, Source.Length)
-        ' The engine copies the whole array into its own buffer, so an empty array passes a length
-        ' of zero.
-        _functionTable.AddToBuffer(_handle, InputPtr, Ptr.AddrOfPinnedObject(), Source.Length)
-        ' LoadFromBuffer reads the engine-side copy rather than the managed array.
-        Dim oRet As Integer = _functionTable.LoadFromBuffer(_handle, InputPtr, Password)
-        ' The engine buffer is released after loading whether or not loading succeeded. The result
-        ' is returned unchanged.
-        _functionTable.ReleaseBuffer(_handle, InputPtr)
-        ' The pin is freed last, after the engine no longer needs the managed array.
-        Ptr.Free()
-        Return oRet
+        Try
+            Dim InputPtr As IntPtr = _functionTable.CreateBuffer(_handle, Source.Length)
+            Try
+                ' The engine copies the whole array into its own buffer, so an empty array passes a
+                ' length of zero.
+                _functionTable.AddToBuffer(_handle, InputPtr, Ptr.AddrOfPinnedObject(), Source.Length)
+                ' LoadFromBuffer reads the engine-side copy rather than the managed array.
+                Dim oRet As Integer = _functionTable.LoadFromBuffer(_handle, InputPtr, Password)
+                Return oRet
+            Finally
+                ' The engine buffer is released after loading whether or not loading succeeded, also
+                ' when a call throws. The result is returned unchanged.
+                _functionTable.ReleaseBuffer(_handle, InputPtr)
+            End Try
+        Finally
+            ' The pin is freed last, after the engine no longer needs the managed array.
+            Ptr.Free()
+        End Try
     End Function
 
     Public Function AddBookmark(ByVal Parent As Integer, ByVal Title As String) As Integer

@@ -165,13 +165,14 @@ Friend Class SlideMerger
         ' Only the first line of the input file is read. It must hold a JSON array of string
         ' arrays.
         Dim jsonLine As String = inputReader.ReadLine()
+        inputReader.Close()
         Dim entries As String()() = JsonConvert.DeserializeObject(Of String()())(jsonLine)
         Dim useOpenXml As Boolean = False
         Dim resultName As String = ""
         ' A single .pptx path anywhere in the list, including the template entry, switches the
         ' whole merge to the PresentationEx API.
         For Each entry As String() In entries
-            If entry(0).EndsWith(StringTable.PptxSuffix) Then
+            If entry(0).EndsWith(StringTable.PptxSuffix, StringComparison.OrdinalIgnoreCase) Then
                 useOpenXml = True
                 Exit For
             End If
@@ -189,8 +190,12 @@ Friend Class SlideMerger
             ' entries(0) throws.
             If Not String.Equals(entries(0)(0), "") AndAlso Not String.Equals(entries(0)(1), "") Then
                 Dim templateStream As FileStream = OpenReadStream(entries(0)(0))
-                Dim template As New asspp.PresentationEx(templateStream)
-                templateStream.Close()
+                Dim template As asspp.PresentationEx = Nothing
+                Try
+                    template = New asspp.PresentationEx(templateStream)
+                Finally
+                    templateStream.Close()
+                End Try
                 ' A non-numeric template id throws outside any Try, which ends the whole run.
                 Dim templateSlide As asspp.SlideEx = template.GetSlideById(Convert.ToUInt32(entries(0)(1)))
                 master = templateSlide.LayoutSlide.MasterSlide
@@ -221,10 +226,14 @@ Friend Class SlideMerger
                 Dim slideNumber As Integer = 0
                 Try
                     Dim sourceStream As FileStream = OpenReadStream(entry(0))
-                    Dim source As New asspp.PresentationEx(sourceStream)
+                    Dim source As asspp.PresentationEx = Nothing
                     ' The stream is closed as soon as the presentation has been constructed from
-                    ' it.
-                    sourceStream.Close()
+                    ' it, or has failed to be.
+                    Try
+                        source = New asspp.PresentationEx(sourceStream)
+                    Finally
+                        sourceStream.Close()
+                    End Try
                     Dim sourceSlide As asspp.SlideEx = source.GetSlideById(Convert.ToUInt32(entry(1)))
                     slideNumber = sourceSlide.SlideNumber
                     WriteProgress(progressFolder, String.Format(StringTable.PptxProgressFormat, slideNumber, shortName))
@@ -338,8 +347,12 @@ Friend Class SlideMerger
                 Dim slidePosition As Integer = 0
                 Try
                     Dim sourceStream As FileStream = OpenReadStream(entry(0))
-                    Dim source As New assp.Presentation(sourceStream)
-                    sourceStream.Close()
+                    Dim source As assp.Presentation = Nothing
+                    Try
+                        source = New assp.Presentation(sourceStream)
+                    Finally
+                        sourceStream.Close()
+                    End Try
                     ' One id map per source file is shared across all clones from that file, so
                     ' shared objects are not duplicated.
                     If idMaps.ContainsKey(entry(0)) Then

@@ -64,6 +64,10 @@ Partial Public Class clsJob_Proof
         ' The size is requested after the image call because it describes the buffer that call
         ' just produced. Swapping these two steps would read the size of an earlier buffer.
         Dim ByteCount As Int32 = _functionTable.GetImageBufferSize(_handle)
+        ' A failed image call gives a null pointer: there is nothing to copy.
+        If Result = IntPtr.Zero Then
+            Return New Byte(-1) {}
+        End If
         ' VB array bounds include the upper index, hence ByteCount - 1. A count of 4096 gives
         ' indexes 0 to 4095. A count of 0 gives New Byte(-1), an empty array, and the copy then
         ' moves nothing.
