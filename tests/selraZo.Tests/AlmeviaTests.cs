@@ -34,13 +34,11 @@ namespace selraZo.Tests
             Assert.Equal(3, reply.Elements("slide").Count());
             Assert.DoesNotContain("Northbank", reply.ToString());
 
-            // txt, html or js: the Open XML engine on the action itself.
-            string action = Path.Combine(thRoot, "deck.txt");
-            File.Copy(ExtractionTests.Deck, action, true);
-            almevia.CallResult ex = Request(action, null, thRoot);
+            // txt, html or js: the Open XML engine on path.
+            almevia.CallResult ex = Request("deck.txt", ExtractionTests.Deck, thRoot);
             Assert.Equal("success", ex.Status);
             reply = ExtractionTests.Parse(ex.Rxml);
-            Assert.Equal(action, (string)reply.Attribute("path"));
+            Assert.Equal(ExtractionTests.Deck, (string)reply.Attribute("path"));
             Assert.Contains("Northbank", reply.ToString());
 
             almevia.CallResult other = Request("deck.doc", ExtractionTests.Deck, thRoot);

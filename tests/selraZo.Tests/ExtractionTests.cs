@@ -2,6 +2,7 @@ using System;
 using System.ComponentModel;
 using System.Drawing;
 using System.IO;
+using System.IO.Packaging;
 using System.Linq;
 using System.Xml.Linq;
 using Xunit;
@@ -94,6 +95,22 @@ namespace selraZo.Tests
             Assert.Equal("Route Riders Northbank 41200", text[1]);
             Assert.Equal("Tide gauge  Crane lease   Open questions", text[2]);
             Assert.Equal(new[] { "Mention the storm repairs", "Numbers from October", "" }, Texts(reply, "notes"));
+        }
+
+        [Fact]
+        public void NonLatinTextIsKept()
+        {
+            string deck = Path.Combine(thRoot, "russian.pptx");
+            File.Copy(Deck, deck, true);
+            using (Package package = Package.Open(deck))
+            {
+                PackagePart core = package.GetPart(new Uri("/docProps/core.xml", UriKind.Relative));
+                string xml = new StreamReader(core.GetStream()).ReadToEnd();
+                using (var writer = new StreamWriter(core.GetStream(FileMode.Create)))
+                    writer.Write(xml.Replace("Quarterly Review", "Квартальный обзор"));
+            }
+
+            Assert.Equal("Квартальный обзор", (string)Parse(Extractor.extract(deck, thRoot, 800)).Attribute("title"));
         }
 
         [Fact]

@@ -130,7 +130,7 @@ namespace almevia
 
             else if (action.ToLower().EndsWith("txt") || action.ToLower().EndsWith("html") || action.ToLower().EndsWith("js"))
             {
-                retVal = CallWithTimeout(sb.Extractor.extractEx, action, col["rel"], cfg_full_width, 600000);
+                retVal = CallWithTimeout(sb.Extractor.extractEx, col["path"], col["rel"], cfg_full_width, 600000);
             }
 
             else

@@ -221,12 +221,13 @@ namespace selraZo
         private static string cleanString(string source)
         {
             string result = "";
-            // Characters 0 to 31 and all characters at 253 or above become spaces, then the ends
-            // are trimmed; an input of only such characters yields an empty string.
+            // Characters 0 to 31 and the two that XML cannot hold, U+FFFE and U+FFFF, become
+            // spaces, then the ends are trimmed; an input of only such characters yields an empty
+            // string.
             foreach (char c in source)
             {
                 int code = c;
-                if (code <= 31 || code >= 253)
+                if (code <= 31 || code >= 0xFFFE)
                     result += " ";
                 else
                     result += c;
@@ -365,10 +366,16 @@ namespace selraZo
                     throw new System.ComponentModel.Win32Exception(win32error);
                 }
                 pptFile = new FileStream(fhandle, FileAccess.Read);
-                pres = new Aspose.Slides.Presentation(pptFile);
-                // The stream is closed right after the presentation is built, and all slide work
-                // below goes through pres only.
-                pptFile.Close();
+                try
+                {
+                    pres = new Aspose.Slides.Presentation(pptFile);
+                }
+                finally
+                {
+                    // The stream is closed right after the presentation is built, or fails to
+                    // be, and all slide work below goes through pres only.
+                    pptFile.Close();
+                }
             }
             catch (Exception ex)
             {
@@ -463,6 +470,7 @@ namespace selraZo
                 thumb = slide.GetThumbnail(1, 1);
                 r1 = full_width / thumb.Width;
                 r2 = fill_height / thumb.Height;
+                thumb.Dispose();
                 // The smaller factor keeps the aspect ratio and fits both sides in the box: a
                 // 960x540 slide with width 1024 gives r1 = 1.067 and r2 = 1.422, so r1 wins and
                 // the image is 1024x576.
@@ -501,6 +509,7 @@ namespace selraZo
                     // becomes 200x150.
                     r1 = 200f / thumb_small.Width;
                     r2 = 150f / thumb_small.Height;
+                    thumb_small.Dispose();
                     if (r1 < r2)
                         thumb_small = slide.GetThumbnail(r1, r1);
                     else
@@ -533,7 +542,7 @@ namespace selraZo
                     text += " " + extrInfo.Text;
                     if (extrInfo.Status != Settings.Default.MSG_OK)
                         status += " " + extrInfo.Status;
-                    else
+                    else if (status.Equals(Settings.Default.VAL_EMPTY))
                         status = Settings.Default.VAL_EMPTY;
                 }
                 catch (Exception ex)
@@ -653,11 +662,12 @@ namespace selraZo
                 return ht;
             }
             ArrayList actEntryCol;
-            Regex rx = new Regex(@"data(\d+).xml");
+            Regex rx = new Regex(@"slide(\d+)\.xml");
             Logger logger = LogManager.GetCurrentClassLogger();
+            Package p = null;
             try
             {
-                Package p = Package.Open(pubFile, FileMode.Open, FileAccess.Read, FileShare.Read);
+                p = Package.Open(pubFile, FileMode.Open, FileAccess.Read, FileShare.Read);
                 PackagePart presentationparts = null;
                 
                 // Only the first office-document relationship is used as the presentation part.
@@ -686,7 +696,7 @@ namespace selraZo
                 // The slide size cx and cy is the divisor that turns shape positions into
                 // fractions of the slide.
                 XmlNode sldSzLst = xmlDoc1.SelectSingleNode("//p:sldSz",xmldoc_ns_fcd_mgr);
-                XmlNode sz = sldSzLst.SelectSingleNode("@*",xmldoc_ns_fcd_mgr);
+                XmlNode sz = sldSzLst;
                 float cx = float.Parse(sz.Attributes.GetNamedItem("cx").Value);
                 float cy = float.Parse(sz.Attributes.GetNamedItem("cy").Value);
                 
@@ -698,8 +708,8 @@ namespace selraZo
                     String relsSlidesXml = slidePart.Uri.OriginalString;
 
                     // The slide number is taken from the digits the regex finds in the slide part
-                    // name; a name without a match makes Int32.Parse throw and ends the whole
-                    // scan.
+                    // name, e.g. 3 from /ppt/slides/slide3.xml; a name without a match makes
+                    // Int32.Parse throw and ends the whole scan.
                     Match m = rx.Match(relsSlidesXml);
                     Group g = m.Groups[1];
 
@@ -714,9 +724,9 @@ namespace selraZo
                     {
                         // Positions are normalised by slide size: an offset x of 914400 on a slide
                         // 9144000 wide gives 0.1.
-                        XmlNode shapeProperties = diagrGfx.SelectSingleNode("//p:xfrm", xmldoc_ns_fcd_mgr);
-                        XmlNode off = shapeProperties.SelectSingleNode("p:off", xmldoc_ns_fcd_mgr);
-                        XmlNode ext = shapeProperties.SelectSingleNode("p:ext", xmldoc_ns_fcd_mgr);
+                        XmlNode shapeProperties = diagrGfx.SelectSingleNode("p:xfrm", xmldoc_ns_fcd_mgr);
+                        XmlNode off = shapeProperties.SelectSingleNode("a:off", xmldoc_ns_fcd_mgr);
+                        XmlNode ext = shapeProperties.SelectSingleNode("a:ext", xmldoc_ns_fcd_mgr);
                         XmlNode offX = off.Attributes.GetNamedItem("x");
                         XmlNode offY = off.Attributes.GetNamedItem("y");
                         XmlNode extCx = ext.Attributes.GetNamedItem("cx");
@@ -789,6 +799,11 @@ namespace selraZo
                 catch(Exception ex) {
                     // Any failure keeps the slides collected so far and returns the partial table.
                     logger.ErrorException(Resources.Extractor_generateSmartArt,ex);
+                }
+                finally
+                {
+                    if (p != null)
+                        p.Close();
                 }
 
     return ht;
@@ -891,8 +906,14 @@ namespace selraZo
                     throw new System.ComponentModel.Win32Exception(win32error);
                 }
                 pptFile = new FileStream(fhandle, FileAccess.Read);
-                pres = new Aspose.Slides.Pptx.PresentationEx(pptFile);
-                pptFile.Close();
+                try
+                {
+                    pres = new Aspose.Slides.Pptx.PresentationEx(pptFile);
+                }
+                finally
+                {
+                    pptFile.Close();
+                }
             }
             catch (Exception ex)
             {
@@ -949,6 +970,7 @@ namespace selraZo
 
                     float r1 = full_width / thumb.Width;
                     float r2 = fill_height / thumb.Height;
+                    thumb.Dispose();
                     // As in the old format, the smaller factor fits a 4:3 box while keeping the
                     // aspect ratio.
                     if (r1 < r2)
@@ -977,6 +999,10 @@ namespace selraZo
                         status += ex.Message + " ";
                         continue;
                     }
+                    finally
+                    {
+                        thumb.Dispose();
+                    }
                 }
 
                 // small size
@@ -989,6 +1015,7 @@ namespace selraZo
                     {
                         float r1 = 200f / thumb_small.Width;
                         float r2 = 150f / thumb_small.Height;
+                        thumb_small.Dispose();
                         if (r1 < r2)
                             thumb_small = slide.GetThumbnail(r1, r1);
                         else
@@ -1014,6 +1041,10 @@ namespace selraZo
                         logger.ErrorException(String.Format(Resources.Extractor_extractEx_cannot_save_small_thumb_x_file_, slideNumber, path), ex);
                         status += ex.Message + " ";
                         continue;
+                    }
+                    finally
+                    {
+                        thumb_small.Dispose();
                     }
                 }
 
@@ -1062,10 +1093,10 @@ namespace selraZo
                         {
                             status += extrInfo.Status + " ";
                         }
-                        else
+                        else if (status.Equals("") || status.Equals(Settings.Default.VAL_EMPTY))
                         {
-                            // In the notes loop a successful shape replaces the whole status with
-                            // VAL_OK.
+                            // As for the slide's shapes, a successful shape sets VAL_OK only while
+                            // no problem has been recorded yet.
                             status = Settings.Default.VAL_OK;
                         }
                     }
