@@ -341,12 +341,12 @@ namespace selraZo
             string path1;
             try
             {
-                // A path starting with WNP_PREFIX has its first character dropped and is placed
-                // under ROOT_UNC; every other path gets LONG_PATH_PREFIX so it may run past
+                // A path starting with WNP_PREFIX has that prefix dropped and is placed under
+                // ROOT_UNC; every other path gets LONG_PATH_PREFIX so it may run past
                 // MAX_PATH.
                 if (path.StartsWith(globs.WNP_PREFIX))
                 {
-                    path1 = globs.ROOT_UNC + @"\" + path.Substring(1);
+                    path1 = globs.ROOT_UNC + @"\" + path.Substring(globs.WNP_PREFIX.Length);
                 }
                 else
                 {
@@ -893,7 +893,7 @@ namespace selraZo
             {
                 if (path.StartsWith(globs.WNP_PREFIX))
                 {
-                    path1 = globs.ROOT_UNC + @"\" + path.Substring(1);
+                    path1 = globs.ROOT_UNC + @"\" + path.Substring(globs.WNP_PREFIX.Length);
                 }
                 else
                 {

@@ -21,7 +21,7 @@ namespace selraZo
 		public const string EXT_THUMB = ".png";
 		public const string EXT_PPT = ".ppt";
 		public const string EXT_PPS = ".pps";
-		// A path under the network root: its first character is dropped before ROOT_UNC goes in front.
+		// A path under the network root: this prefix is dropped before ROOT_UNC goes in front.
 		public const string WNP_PREFIX = @"\\";
 		public const string ROOT_UNC = @"\\?\UNC";
 		// The Win32 long-path prefix, which lets a path run past MAX_PATH.
