@@ -67,7 +67,7 @@ namespace selraZo
             internal int nFileSizeLow;
             internal int dwReserved0;
             internal int dwReserved1;
-            [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 260)]
+            [MarshalAs(UnmanagedType.ByValTStr, SizeConst = MAX_PATH)]
             internal string cFileName;
             [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 14)]
             internal string cAlternate;
@@ -338,7 +338,7 @@ namespace selraZo
             Aspose.Slides.Slide slide;
             FileStream pptFile;
             SafeFileHandle fhandle;
-            string path1;
+            string longPath;
             try
             {
                 // A path starting with WNP_PREFIX has that prefix dropped and is placed under
@@ -346,16 +346,16 @@ namespace selraZo
                 // MAX_PATH.
                 if (path.StartsWith(globs.WNP_PREFIX))
                 {
-                    path1 = globs.ROOT_UNC + @"\" + path.Substring(globs.WNP_PREFIX.Length);
+                    longPath = globs.ROOT_UNC + @"\" + path.Substring(globs.WNP_PREFIX.Length);
                 }
                 else
                 {
-                    path1 = globs.LONG_PATH_PREFIX + path;
+                    longPath = globs.LONG_PATH_PREFIX + path;
                 }
                 // The share mask lets other processes keep the file open for reading, writing or
                 // deleting while it is read here; OpenExisting makes the call fail rather than
                 // create a file when the path is absent.
-                fhandle = CreateFileW(path1, EFileAccess.GenericRead, EFileShare.Read | EFileShare.Write | EFileShare.Delete, IntPtr.Zero, ECreationDisposition.OpenExisting, (EFileAttributes)0, IntPtr.Zero);
+                fhandle = CreateFileW(longPath, EFileAccess.GenericRead, EFileShare.Read | EFileShare.Write | EFileShare.Delete, IntPtr.Zero, ECreationDisposition.OpenExisting, (EFileAttributes)0, IntPtr.Zero);
                 // The error code must be read straight after CreateFileW, because SetLastError =
                 // true only keeps it until the next call that touches the thread's last error.
                 int win32error = Marshal.GetLastWin32Error();
@@ -382,16 +382,14 @@ namespace selraZo
                 logger.ErrorException(String.Format(Resources.Extractor_extract_faild_open_ppt_file_, path), ex);
                 // On an open failure the result holds no slides, no document properties and the
                 // exception message as status.
-                byte[] bresult = packPPTX(path, results, ex.Message);
-                return bresult;
+                return packPPTX(path, results, ex.Message);
             }
             for (int i = 0; i < pres.Slides.Count; i++)
             {
                 // если сработал флаг прерывания парсинга
                 if (globs.stopExtracting)
                 {
-                    byte[] bresult = packPPTX(path, new ArrayList(), "Aspose.Slides abstract");
-                    return bresult;
+                    return packPPTX(path, new ArrayList(), "Aspose.Slides abstract");
                 }
 
                 try
@@ -419,9 +417,7 @@ namespace selraZo
 
             // The old format passes an empty content status, since only the PPTX path reads
             // ContentStatus.
-            byte[] bresult_ = packPPTX(path, results, status, pres.DocumentProperties.Author, pres.DocumentProperties.Category, pres.DocumentProperties.Comments, pres.DocumentProperties.Company, pres.DocumentProperties.Keywords, pres.DocumentProperties.Manager, "", pres.DocumentProperties.Subject, pres.DocumentProperties.Title);
-            pres = null;
-            return bresult_;
+            return packPPTX(path, results, status, pres.DocumentProperties.Author, pres.DocumentProperties.Category, pres.DocumentProperties.Comments, pres.DocumentProperties.Company, pres.DocumentProperties.Keywords, pres.DocumentProperties.Manager, "", pres.DocumentProperties.Subject, pres.DocumentProperties.Title);
 
         }
 
@@ -668,73 +664,72 @@ namespace selraZo
             try
             {
                 p = Package.Open(pubFile, FileMode.Open, FileAccess.Read, FileShare.Read);
-                PackagePart presentationparts = null;
+                PackagePart presentationPart = null;
                 
                 // Only the first office-document relationship is used as the presentation part.
                 foreach (PackageRelationship relationship in p.GetRelationshipsByType(globs.REL_OFFICE_DOC))
                 {
                     Uri partUri = PackUriHelper.ResolvePartUri(new Uri("/", UriKind.Relative), relationship.TargetUri);
-                    presentationparts = p.GetPart(partUri);
+                    presentationPart = p.GetPart(partUri);
                     break;
                 }
-                if (presentationparts == null)
+                if (presentationPart == null)
                 {
                     return ht;
                 }
                 
                 NameTable nt = new NameTable();
-                XmlNamespaceManager xmldoc_ns_fcd_mgr = new XmlNamespaceManager(nt);
-                xmldoc_ns_fcd_mgr.AddNamespace("p", globs.NS_A_P);
-                xmldoc_ns_fcd_mgr.AddNamespace("a", globs.NS_A_MAIN);
-                xmldoc_ns_fcd_mgr.AddNamespace("r", globs.NS_RELS);
-                xmldoc_ns_fcd_mgr.AddNamespace(globs.NS_DGRAM, globs.NS_RELS_DGRAM);
+                XmlNamespaceManager nsManager = new XmlNamespaceManager(nt);
+                nsManager.AddNamespace("p", globs.NS_A_P);
+                nsManager.AddNamespace("a", globs.NS_A_MAIN);
+                nsManager.AddNamespace("r", globs.NS_RELS);
+                nsManager.AddNamespace(globs.NS_DGRAM, globs.NS_RELS_DGRAM);
                 
-                XmlDocument xmlDoc1 = new XmlDocument(nt);
+                XmlDocument presentationXml = new XmlDocument(nt);
                 
-                xmlDoc1.Load(presentationparts.GetStream());
+                presentationXml.Load(presentationPart.GetStream());
                 
                 // The slide size cx and cy is the divisor that turns shape positions into
                 // fractions of the slide.
-                XmlNode sldSzLst = xmlDoc1.SelectSingleNode("//p:sldSz",xmldoc_ns_fcd_mgr);
-                XmlNode sz = sldSzLst;
+                XmlNode sz = presentationXml.SelectSingleNode("//p:sldSz",nsManager);
                 float cx = float.Parse(sz.Attributes.GetNamedItem("cx").Value);
                 float cy = float.Parse(sz.Attributes.GetNamedItem("cy").Value);
                 
-                foreach (PackageRelationship relationship in presentationparts.GetRelationshipsByType(globs.REL_SLIDE))
+                foreach (PackageRelationship relationship in presentationPart.GetRelationshipsByType(globs.REL_SLIDE))
                 {
 
-                    Uri partUri = PackUriHelper.ResolvePartUri(presentationparts.Uri, relationship.TargetUri);
+                    Uri partUri = PackUriHelper.ResolvePartUri(presentationPart.Uri, relationship.TargetUri);
                     PackagePart slidePart = p.GetPart(partUri);
-                    String relsSlidesXml = slidePart.Uri.OriginalString;
+                    String slideUri = slidePart.Uri.OriginalString;
 
                     // The slide number is taken from the digits the regex finds in the slide part
                     // name, e.g. 3 from /ppt/slides/slide3.xml; a name without a match makes
                     // Int32.Parse throw and ends the whole scan.
-                    Match m = rx.Match(relsSlidesXml);
+                    Match m = rx.Match(slideUri);
                     Group g = m.Groups[1];
 
                     int slideNo = Int32.Parse(g.Value);
                     
-                    XmlDocument xmlDoc = new XmlDocument(nt);
+                    XmlDocument slideXml = new XmlDocument(nt);
                     
-                    xmlDoc.Load(slidePart.GetStream());
+                    slideXml.Load(slidePart.GetStream());
 
                     Hashtable offsets = new Hashtable();
-                    foreach (XmlNode diagrGfx in xmlDoc.SelectNodes(globs.XPATH_DGRM, xmldoc_ns_fcd_mgr))
+                    foreach (XmlNode diagrGfx in slideXml.SelectNodes(globs.XPATH_DGRM, nsManager))
                     {
                         // Positions are normalised by slide size: an offset x of 914400 on a slide
                         // 9144000 wide gives 0.1.
-                        XmlNode shapeProperties = diagrGfx.SelectSingleNode("p:xfrm", xmldoc_ns_fcd_mgr);
-                        XmlNode off = shapeProperties.SelectSingleNode("a:off", xmldoc_ns_fcd_mgr);
-                        XmlNode ext = shapeProperties.SelectSingleNode("a:ext", xmldoc_ns_fcd_mgr);
+                        XmlNode shapeProperties = diagrGfx.SelectSingleNode("p:xfrm", nsManager);
+                        XmlNode off = shapeProperties.SelectSingleNode("a:off", nsManager);
+                        XmlNode ext = shapeProperties.SelectSingleNode("a:ext", nsManager);
                         XmlNode offX = off.Attributes.GetNamedItem("x");
                         XmlNode offY = off.Attributes.GetNamedItem("y");
                         XmlNode extCx = ext.Attributes.GetNamedItem("cx");
                         XmlNode extCy = ext.Attributes.GetNamedItem("cy");
-                        foreach (XmlNode graphic in diagrGfx.SelectNodes(globs.XPATH_GRAPHIC, xmldoc_ns_fcd_mgr))
+                        foreach (XmlNode graphic in diagrGfx.SelectNodes(globs.XPATH_GRAPHIC, nsManager))
                         {
-                            XmlNode graphicData = graphic.SelectSingleNode(globs.XPATH_GRAPHIC_DATA, xmldoc_ns_fcd_mgr);
-                            XmlNode relIds = graphicData.SelectSingleNode(globs.XPATH_REL_IDS, xmldoc_ns_fcd_mgr);
+                            XmlNode graphicData = graphic.SelectSingleNode(globs.XPATH_GRAPHIC_DATA, nsManager);
+                            XmlNode relIds = graphicData.SelectSingleNode(globs.XPATH_REL_IDS, nsManager);
                             if (relIds != null)
                             {
                                 String relId = relIds.Attributes.GetNamedItem(globs.ATTR_DM, globs.NS_RELS).Value;
@@ -752,23 +747,23 @@ namespace selraZo
                     foreach (PackageRelationship drelationship in slidePart.GetRelationshipsByType(globs.REL_DIAGDATA))
                     {
                         String rid=drelationship.Id;
-                        String diagPath = "";
+                        String diagText = "";
                         Uri diagPartUri = PackUriHelper.ResolvePartUri(slidePart.Uri, drelationship.TargetUri);
                         PackagePart diagPart = p.GetPart(diagPartUri);
-                        XmlDocument xmlDocDiag = new XmlDocument(nt);
-                        xmlDocDiag.Load(diagPart.GetStream());
-                        XmlNodeList txtColl=xmlDocDiag.SelectNodes(globs.XPATH_TXT, xmldoc_ns_fcd_mgr);
+                        XmlDocument diagramXml = new XmlDocument(nt);
+                        diagramXml.Load(diagPart.GetStream());
+                        XmlNodeList txtColl=diagramXml.SelectNodes(globs.XPATH_TXT, nsManager);
                         foreach (XmlNode node in txtColl)
                         {
-                            diagPath = diagPath + node.InnerText + " ";
+                            diagText = diagText + node.InnerText + " ";
                         }
-                        if (!diagPath.Equals(""))
+                        if (!diagText.Equals(""))
                         {
                             SmartArtEntry sArt = new SmartArtEntry();
                             // The offsets array is null when no graphic frame referenced this
                             // relationship id.
                             sArt.OffExt = (float[])offsets[rid];
-                            sArt.sText = diagPath;
+                            sArt.sText = diagText;
 
                             // Entries for one slide number build up in a single list.
                             if (ht.ContainsKey(slideNo))
@@ -810,15 +805,14 @@ namespace selraZo
     
       
     }
-        private static void drawSmartArt(System.Drawing.Bitmap bitmap, float thum_width, System.Collections.ArrayList smartArtCol)
+        private static void drawSmartArt(System.Drawing.Bitmap bitmap, float thumb_width, System.Collections.ArrayList smartArtCol)
     {
 
-        // whiteBrush holds black and blackBrush holds white: boxes are filled white with a black
-        // outline and black text.
-        SolidBrush whiteBrush = new SolidBrush(Color.Black);
-        SolidBrush blackBrush = new SolidBrush(Color.White);
+        // Boxes are filled white with a black outline and black text.
+        SolidBrush blackBrush = new SolidBrush(Color.Black);
+        SolidBrush whiteBrush = new SolidBrush(Color.White);
 
-        Pen blackPen = new Pen(whiteBrush);
+        Pen blackPen = new Pen(blackBrush);
         blackPen.Width = 1;
 
         Graphics g = Graphics.FromImage(bitmap);
@@ -833,17 +827,15 @@ namespace selraZo
             // The text area is inset 2 pixels on each side inside the box.
             System.Drawing.Rectangle textBoundsRect = new System.Drawing.Rectangle((int)(sArtEntry.OffExt[0] * bitmap.Width) + 2, (int)(sArtEntry.OffExt[1] * bitmap.Height) + 2,
                 (int)(sArtEntry.OffExt[2] * bitmap.Width) - 4, (int)(sArtEntry.OffExt[3] * bitmap.Height) - 4);
-            g.FillRectangle(blackBrush,shapeBoundsRect);
+            g.FillRectangle(whiteBrush,shapeBoundsRect);
             g.DrawRectangle(blackPen, shapeBoundsRect);
             // The font starts at 2.4% of the thumbnail width, for example 24.6 for width 1024, and
             // drops 1 point per try.
-            float fontSize = thum_width * 0.024f;
+            float fontSize = thumb_width * 0.024f;
 
             System.Drawing.Font font=null;
-            // rectWidth holds the box height and rectHeight the box width, as used in the measure
-            // below.
-            float rectWidth = sArtEntry.OffExt[3] * bitmap.Height-4;
-            float rectHeight = sArtEntry.OffExt[2] * bitmap.Width-4;
+            float rectHeight = sArtEntry.OffExt[3] * bitmap.Height-4;
+            float rectWidth = sArtEntry.OffExt[2] * bitmap.Width-4;
 
             String txt = "Полнеоценная графика " + sArtEntry.sText;
             // The loop stops at the first size whose wrapped text height fits; if none fits, the
@@ -853,17 +845,17 @@ namespace selraZo
                 if (font != null)
                 { font.Dispose(); }
                 font = new System.Drawing.Font("Arial", fontSize);
-                SizeF textSize = g.MeasureString(txt, font, (int)rectHeight);
-                if(textSize.Height<=rectWidth)
+                SizeF textSize = g.MeasureString(txt, font, (int)rectWidth);
+                if(textSize.Height<=rectHeight)
                     break;
             }
-            g.DrawString(txt, font, whiteBrush,textBoundsRect);
+            g.DrawString(txt, font, blackBrush,textBoundsRect);
             font.Dispose();
 
         }
         g.Dispose();
-        whiteBrush.Dispose();
         blackBrush.Dispose();
+        whiteBrush.Dispose();
         blackPen.Dispose();
     }
 
@@ -888,18 +880,18 @@ namespace selraZo
             float fill_height = (full_width * 3) / 4;
 
             SafeFileHandle fhandle;
-            string path1;
+            string longPath;
             try
             {
                 if (path.StartsWith(globs.WNP_PREFIX))
                 {
-                    path1 = globs.ROOT_UNC + @"\" + path.Substring(globs.WNP_PREFIX.Length);
+                    longPath = globs.ROOT_UNC + @"\" + path.Substring(globs.WNP_PREFIX.Length);
                 }
                 else
                 {
-                    path1 = globs.LONG_PATH_PREFIX + path;
+                    longPath = globs.LONG_PATH_PREFIX + path;
                 }
-                fhandle = CreateFileW(path1, EFileAccess.GenericRead, EFileShare.Read | EFileShare.Write | EFileShare.Delete, IntPtr.Zero, ECreationDisposition.OpenExisting, (EFileAttributes)0, IntPtr.Zero);
+                fhandle = CreateFileW(longPath, EFileAccess.GenericRead, EFileShare.Read | EFileShare.Write | EFileShare.Delete, IntPtr.Zero, ECreationDisposition.OpenExisting, (EFileAttributes)0, IntPtr.Zero);
                 int win32error = Marshal.GetLastWin32Error();
                 if (fhandle.IsInvalid)
                 {
@@ -918,8 +910,7 @@ namespace selraZo
             catch (Exception ex)
             {
                 logger.ErrorException(String.Format(Resources.Extractor_extractEx_faild_open_x_file_, path), ex);
-                byte[] bresult = packPPTX(path, results, ex.Message);
-                return bresult;
+                return packPPTX(path, results, ex.Message);
             }
 
             for (int i = 0; i < pres.Slides.Count; i++)
@@ -927,8 +918,7 @@ namespace selraZo
                 // если сработал флаг прерывания парсинга
                 if (globs.stopExtracting)
                 {
-                    byte[] bresult = packPPTX(path, new ArrayList(), "Aspose.Slides abstract");
-                    return bresult;
+                    return packPPTX(path, new ArrayList(), "Aspose.Slides abstract");
                 }
                 NameValueCollection slideEntry;
                 int slideNumber;
@@ -1107,9 +1097,7 @@ namespace selraZo
                 results.Add(slideEntry);
             }
             // Unlike the old format, ContentStatus is read from the document here.
-            byte[] bresult_ = packPPTX(path, results, status, pres.DocumentProperties.Author, pres.DocumentProperties.Category, pres.DocumentProperties.Comments, pres.DocumentProperties.Company, pres.DocumentProperties.Keywords, pres.DocumentProperties.Manager, pres.DocumentProperties.ContentStatus, pres.DocumentProperties.Subject, pres.DocumentProperties.Title);
-            pres = null;
-            return bresult_;
+            return packPPTX(path, results, status, pres.DocumentProperties.Author, pres.DocumentProperties.Category, pres.DocumentProperties.Comments, pres.DocumentProperties.Company, pres.DocumentProperties.Keywords, pres.DocumentProperties.Manager, pres.DocumentProperties.ContentStatus, pres.DocumentProperties.Subject, pres.DocumentProperties.Title);
 
         }
 
