@@ -23,8 +23,7 @@ namespace almevia
     {
         public byte[] extractppt(string path, string thRoot, float full_width)
         {
-            byte[] val = selraZo.Extractor.extract(path, thRoot, full_width);
-            return val;
+            return selraZo.Extractor.extract(path, thRoot, full_width);
         }
         /// <summary>
         /// Same contract as extractppt but routed to extractEx; picking the wrong method for a
@@ -32,8 +31,7 @@ namespace almevia
         /// </summary>
         public byte[] extractpptx(string path, string thRoot, float full_width)
         {
-            byte[] val = selraZo.Extractor.extractEx(path, thRoot, full_width);
-            return val;
+            return selraZo.Extractor.extractEx(path, thRoot, full_width);
         }
     }
 }

@@ -67,12 +67,12 @@ namespace almevia
                     sb_logger.DebugException("thread abort or something", e);
                 }
 
-                CallResult cants = default(CallResult);
+                CallResult timedOut = default(CallResult);
 
-                cants.Rxml = encoding.GetBytes(@"<Action type=""EXTRACT"" path=""" + SecurityElement.Escape(path) + @"""><NewAction type=""PICTURE"" aspose-msg-id=""0""></NewAction></Action>");
-                cants.Status = "failure";
+                timedOut.Rxml = encoding.GetBytes(@"<Action type=""EXTRACT"" path=""" + SecurityElement.Escape(path) + @"""><NewAction type=""PICTURE"" aspose-msg-id=""0""></NewAction></Action>");
+                timedOut.Status = "failure";
 
-                return cants;
+                return timedOut;
             }
 
         }
@@ -111,9 +111,7 @@ namespace almevia
 
         public CallResult handle_request(String request)
         {
-            Logger sb_logger = null;
-
-            sb_logger = LogManager.GetLogger("almevia");
+            Logger sb_logger = LogManager.GetLogger("almevia");
 
             UTF8Encoding encoding = new UTF8Encoding();
 

@@ -1,6 +1,3 @@
-using Aspose.Slides;
-using Drawing = System.Drawing;
-
 namespace selraZo
 {
 	struct SmartArtEntry

@@ -1,11 +1,4 @@
 using System;
-using System.Drawing;
-using System.Runtime.InteropServices;
-using ApplicationException = System.ApplicationException;
-using Bitmap = System.Drawing.Bitmap;
-using Color = System.Drawing.Color;
-using Rectangle = System.Drawing.Rectangle;
-using NLog;
 
 namespace selraZo
 {
