@@ -24,7 +24,7 @@ Friend Class SocketBridgeHost
 				appLogger.ErrorException(AppStrings.UnhandledExceptionLogFailed, handlerEx)
 			End If
 		Finally
-			Environment.[Exit](0)
+			Environment.Exit(0)
 		End Try
 	End Sub
 
@@ -42,25 +42,25 @@ Friend Class SocketBridgeHost
 		Dim instNum As String
 		Dim timeout As Single
 
-		Dim targetname As String
+		Dim logDir As String
 		Dim appLogger As Logger = Nothing
 		Dim port As Integer
 		Dim sb As almevia.almevia = Nothing
 		Try
-			Dim Config As IConfigSource
-			Dim temp As String = Environment.GetEnvironmentVariable(AppStrings.PublicConfigIniPath)
-			If String.IsNullOrEmpty(temp) Then
+			Dim config As IConfigSource
+			Dim iniPath As String = Environment.GetEnvironmentVariable(AppStrings.PublicConfigIniPath)
+			If String.IsNullOrEmpty(iniPath) Then
 				Dim assemblyFile As String = System.Reflection.Assembly.GetEntryAssembly().Location
 				' The base folder is two levels above the folder holding the executable. For
 				' example, base\bin\Release\app.exe gives base.
 				Dim baseDir As String = System.IO.Directory.GetParent(System.IO.Directory.GetParent(System.IO.Directory.GetParent(assemblyFile).FullName).FullName).FullName
-				temp = System.IO.Path.Combine(baseDir, AppStrings.ConfigFiles, AppStrings.ConfigFileName)
+				iniPath = System.IO.Path.Combine(baseDir, AppStrings.ConfigFiles, AppStrings.ConfigFileName)
 			End If
 
-			Config = New IniConfigSource(temp)
-			timeout = Config.Configs(AppStrings.RequestTimeout).GetFloat(AppStrings.TimeoutInSeconds)
+			config = New IniConfigSource(iniPath)
+			timeout = config.Configs(AppStrings.RequestTimeout).GetFloat(AppStrings.TimeoutInSeconds)
 
-			Dim logPath As String = Config.Configs(AppStrings.LogPathSection).[Get](AppStrings.LogPathKey)
+			Dim logPath As String = config.Configs(AppStrings.LogPathSection).Get(AppStrings.LogPathKey)
 
 			' With three arguments, args(0) is the port, args(1) the app name and args(2) the
 			' instance. Otherwise args(0) serves as both instance number and port.
@@ -75,17 +75,17 @@ Friend Class SocketBridgeHost
 			' A log path with an extension gets the app name and instance inserted before the
 			' extension. A path without one is formatted with the instance number only.
 			If System.IO.Path.HasExtension(logPath) Then
-				targetname = System.IO.Path.GetDirectoryName(logPath)
+				logDir = System.IO.Path.GetDirectoryName(logPath)
 				Dim filename As String = System.IO.Path.GetFileNameWithoutExtension(logPath)
 				Dim extname As String = System.IO.Path.GetExtension(logPath)
-				logPath = System.IO.Path.Combine(targetname, String.Format(AppStrings.LogFileNameFormat, filename, appName, instNum, extname))
+				logPath = System.IO.Path.Combine(logDir, String.Format(AppStrings.LogFileNameFormat, filename, appName, instNum, extname))
 			Else
 				logPath = String.Format(AppStrings.LogPathFormat, logPath, instNum)
 			End If
 			' Upper-casing makes the level match case-insensitive. Unknown names fall back to
 			' Warn.
-			Dim levelName As String = Config.Configs(AppStrings.LogLevelSection).[Get](AppStrings.LogLevelKey).ToUpper()
-			Dim maxsbextlogfies = Convert.ToInt32(Config.Configs(AppStrings.MaxLogFilesSection).[Get](AppStrings.MaxLogFileNumbers))
+			Dim levelName As String = config.Configs(AppStrings.LogLevelSection).Get(AppStrings.LogLevelKey).ToUpper()
+			Dim maxLogFiles = Convert.ToInt32(config.Configs(AppStrings.MaxLogFilesSection).Get(AppStrings.MaxLogFileNumbers))
 
 			Dim level As LogLevel
 			Select Case levelName
@@ -96,7 +96,7 @@ Friend Class SocketBridgeHost
 				Case AppStrings.WarnLevel, AppStrings.WarningLevel
 					level = LogLevel.Warn
 				Case AppStrings.ErrorLevel
-					level = LogLevel.[Error]
+					level = LogLevel.Error
 				Case AppStrings.FatalLevel
 					level = LogLevel.Fatal
 				Case Else
@@ -109,7 +109,7 @@ Friend Class SocketBridgeHost
 			' Files roll over above 1,048,576 bytes, keeping at most MaxLogFileNumbers archives.
 			target.ArchiveAboveSize = 1024 * 1024
 			target.ArchiveNumbering = ArchiveNumberingMode.Rolling
-			target.MaxArchiveFiles = maxsbextlogfies
+			target.MaxArchiveFiles = maxLogFiles
 			SimpleConfigurator.ConfigureForTargetLogging(target, level)
 
 			appLogger = LogManager.GetLogger(AppStrings.LoggerName)
@@ -124,11 +124,11 @@ Friend Class SocketBridgeHost
 
 			Dim line As String = ""
 			For index As Integer = 0 To args.Length - 1
-				appLogger.[Debug](AppStrings.ApplicationArgList, index, args(index))
+				appLogger.Debug(AppStrings.ApplicationArgList, index, args(index))
 			Next
 			port = Convert.ToInt32(args(0))
 
-			appLogger.[Debug](AppStrings.ServerStartOn & port.ToString())
+			appLogger.Debug(AppStrings.ServerStartOn & port.ToString())
 			Dim pipeinited As Boolean = True
 			Dim serverAddress As IPAddress = IPAddress.Parse(AppStrings.ServerIp)
 			Dim ipEndPoint As New IPEndPoint(serverAddress, port)
@@ -137,21 +137,19 @@ Friend Class SocketBridgeHost
 			Dim utf8 As New UTF8Encoding()
 			Try
 				client.Connect(ipEndPoint)
-				Dim msg As [Byte]() = utf8.GetBytes(AppStrings.ClientHello)
+				Dim msg As Byte() = utf8.GetBytes(AppStrings.ClientHello)
 				client.Send(msg)
 			Catch socketEx As Exception
 				appLogger.FatalException(AppStrings.UnableToConnectToServer, socketEx)
 				Environment.Exit(0)
 			End Try
 
-			Dim bytes As Byte() = New [Byte](4095) {}
+			Dim bytes As Byte() = New Byte(4095) {}
 			' One decoder for the whole connection keeps a character split between two reads whole.
 			Dim decoder As Decoder = utf8.GetDecoder()
 			Dim chars As Char() = New Char(utf8.GetMaxCharCount(bytes.Length) - 1) {}
-			Dim data As String = Nothing
 
-			While line IsNot Nothing AndAlso ((Not (line.Equals(AppStrings.DisconnectRequest))))
-				data = Nothing
+			While line IsNot Nothing AndAlso Not line.Equals(AppStrings.DisconnectRequest)
 				line = ""
 				Dim receivedLen As Integer = client.Receive(bytes)
 				' A read of no bytes means the dispatcher closed the connection.
@@ -159,8 +157,7 @@ Friend Class SocketBridgeHost
 					Exit While
 				End If
 				While receivedLen <> 0
-					data = New String(chars, 0, decoder.GetChars(bytes, 0, receivedLen, chars, 0))
-					line += data
+					line += New String(chars, 0, decoder.GetChars(bytes, 0, receivedLen, chars, 0))
 					' A read shorter than the 4096-byte buffer is taken as the end of a request. A
 					' request that fills the buffer exactly, e.g. 4096 or 8192 bytes, waits here
 					' for more data before it is handled.
@@ -172,7 +169,7 @@ Friend Class SocketBridgeHost
 
 				If line <> "" Then
 					If line.Equals(AppStrings.DisconnectString) Then
-						Dim discresponse As [Byte]() = utf8.GetBytes(AppStrings.DisconnectOk)
+						Dim discresponse As Byte() = utf8.GetBytes(AppStrings.DisconnectOk)
 						client.Send(discresponse)
 						Exit While
 					End If
@@ -192,18 +189,18 @@ Friend Class SocketBridgeHost
 						End Try
 					End If
 					Dim callResult As almevia.CallResult = sb.handle_request(line)
-					Dim str As [Byte]() = callResult.Rxml
-					appLogger.[Debug](AppStrings.SocketSendBytes & str.Length.ToString())
-					client.Send(str)
+					Dim reply As Byte() = callResult.Rxml
+					appLogger.Debug(AppStrings.SocketSendBytes & reply.Length.ToString())
+					client.Send(reply)
 					' The OkDone marker follows the XML so the peer can find where the reply ends.
 					client.Send(utf8.GetBytes(AppStrings.OkDone))
 					' Any status other than NoError ends the process once the reply has been sent.
 					If Not callResult.Status.Equals(AppStrings.NoError) Then
 						Try
-							System.Environment.[Exit](0)
+							System.Environment.Exit(0)
 						Catch ex As Exception
 							appLogger.ErrorException(AppStrings.ErrorStoppingPipeServer, ex)
-							Environment.[Exit](0)
+							Environment.Exit(0)
 						End Try
 					End If
 				End If
@@ -213,10 +210,10 @@ Friend Class SocketBridgeHost
 				appLogger.Fatal(ex)
 			End If
 			Try
-				Environment.[Exit](0)
+				Environment.Exit(0)
 			Catch exx As Exception
 				appLogger.ErrorException(AppStrings.ExitFailed, exx)
-				Environment.[Exit](0)
+				Environment.Exit(0)
 			End Try
 
 		End Try
