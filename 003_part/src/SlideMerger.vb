@@ -426,8 +426,7 @@ Friend Class SlideMerger
         ' Closes the errors array before the object is closed.
         jsonOut.WriteEnd()
         jsonOut.WriteEndObject()
-        Dim output As String = builder.ToString()
-        Console.WriteLine(output)
+        Console.WriteLine(builder.ToString())
     End Sub
 
     Public Enum CreationDisposition As UInteger
