@@ -454,9 +454,9 @@ namespace selraZo
             slideEntry.Add(Settings.Default.VAL_KEY_ABS, fileName);
             string thName = Path.Combine(thRoot, fileName);
             // generate random name
-            string thName_small = generateThumbName(thRoot);
-            slideEntry.Add(Settings.Default.VAL_KEY_SMALL, thName_small);
-            string thPath_small = Path.Combine(thRoot, thName_small);
+            string fileName_small = generateThumbName(thRoot);
+            slideEntry.Add(Settings.Default.VAL_KEY_SMALL, fileName_small);
+            string thName_small = Path.Combine(thRoot, fileName_small);
             // generate filenames
             float fill_height = (full_width * 3) / 4;
             try
@@ -512,8 +512,8 @@ namespace selraZo
                         thumb_small = slide.GetThumbnail(r2, r2);
                 }
 
-                thumb_small.Save(thPath_small);
-                System.IO.File.SetAttributes(thPath_small, File.GetAttributes(thPath_small) & ~FileAttributes.Archive);
+                thumb_small.Save(thName_small);
+                System.IO.File.SetAttributes(thName_small, File.GetAttributes(thName_small) & ~FileAttributes.Archive);
 
                 thumb_small.Dispose();
                 thumb_small = null;
