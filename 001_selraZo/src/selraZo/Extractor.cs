@@ -538,8 +538,6 @@ namespace selraZo
                     text += " " + extrInfo.Text;
                     if (extrInfo.Status != Settings.Default.MSG_OK)
                         status += " " + extrInfo.Status;
-                    else if (status.Equals(Settings.Default.VAL_EMPTY))
-                        status = Settings.Default.VAL_EMPTY;
                 }
                 catch (Exception ex)
                 {
